@@ -236,9 +236,7 @@ namespace ZENMETEC.BarCodePrinter
 
         public void SetBC_RoyalMail([Out, MarshalAs(UnmanagedType.AsAny)] Object stream, string value, int offsetx, int offsety, int width, int height, int dpi, bool incltext)
         {
-            // The second string literal is fixed text inserted between the value and the options.
-            // It never depends on the caller.
-            const string LINE = "%x %y moveto (%value) (LE28HS9Z) (%incltext) royalmail";
+            const string LINE = "%x %y moveto (%value) (%incltext) royalmail";
             string l = (string)LINE.Clone();
             l = l.Replace("%x", offsetx.ToString()); l = l.Replace("%y", offsety.ToString());
             l = l.Replace("%value", EscapePSString(value)); l = l.Replace("%incltext", GetIncludeTextString(incltext));
