@@ -558,7 +558,9 @@ Partial Class Main
         Me.Name = "Main"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Barcode Printer"
+        Me.KeyPreview = True
         AddHandler Me.Load, AddressOf Me.Main_Load
+        AddHandler Me.KeyDown, AddressOf Me.Main_KeyDown
         Me.menuStrip1.ResumeLayout(False)
         Me.menuStrip1.PerformLayout()
         CType(Me.txt_Solanin, System.ComponentModel.ISupportInitialize).EndInit()

@@ -1,0 +1,20 @@
+Namespace My
+    ''' <summary>
+    ''' Starts the program with Main as its main form; the compiler's My template supplies Sub Main.
+    ''' </summary>
+    Partial Friend Class MyApplication
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
+        Public Sub New()
+            MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.SaveMySettingsOnExit = False
+            Me.ShutdownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.BarCodePrinter.Main
+        End Sub
+    End Class
+End Namespace
