@@ -4,7 +4,6 @@ using System;
 using BarcodePrinter.Models;
 using Newtonsoft.Json;
 using System.Windows.Forms;
-using BarcodePrinter.Commons;
 using System.Reflection;
 using System.Threading.Tasks;
 

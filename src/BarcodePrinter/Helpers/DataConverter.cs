@@ -38,7 +38,7 @@ namespace BarcodePrinter.Helpers
         /// One column per public instance property, in reflection order. A Nullable&lt;T&gt;
         /// property becomes a column of T, because DataTable columns cannot be Nullable types.
         /// </summary>
-        public static DataTable ToDataTable<T>(List<T> items)
+        public static DataTable ToDataTable<T>(this List<T> items)
         {
             DataTable tb = new DataTable(typeof(T).Name);
             PropertyInfo[] prop = typeof(T).GetProperties(BindingFlags.Public | BindingFlags.Instance);

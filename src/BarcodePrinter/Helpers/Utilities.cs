@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.ComponentModel;
 using System.Xml.Linq;
 using System.Drawing;
 using System.Reflection;
@@ -124,6 +125,25 @@ namespace BarcodePrinter.Helpers
                 // control must expose every property that is not NotBindable, or Add throws.
                 targetControl.DataBindings.Add(property.Name.ToString(), sourceObject, property.Name.ToString(), true, DataSourceUpdateMode.OnPropertyChanged);
             }
+            if (sourceObject is INotifyPropertyChanged source)
+                ReadBindingsOnChange(source, targetControl);
+        }
+
+        /// <summary>
+        /// Re-reads the controls' bindings to a source when it reports a change. Mono's bindings do
+        /// not listen to INotifyPropertyChanged themselves. Returns the handler, to detach it.
+        /// </summary>
+        public static PropertyChangedEventHandler ReadBindingsOnChange(INotifyPropertyChanged source, params Control[] controls)
+        {
+            PropertyChangedEventHandler handler = (s, e) =>
+            {
+                foreach (Control control in controls)
+                    foreach (Binding binding in control.DataBindings)
+                        if (binding.DataSource == source && binding.BindingMemberInfo.BindingField == e.PropertyName)
+                            binding.ReadValue();
+            };
+            source.PropertyChanged += handler;
+            return handler;
         }
 
         public static string ConvertPrice(string price)

@@ -1,5 +1,6 @@
 using System.Data;
 using BarcodePrinter.Helpers;
+using BarcodePrinter.WebService;
 using System;
 
 namespace BarcodePrinter.Models

@@ -13,7 +13,6 @@ using BarcodePrinter.ViewModels;
 using Newtonsoft.Json.Linq;
 using static BarcodePrinter.Helpers.LogsHelper;
 using static BarcodePrinter.UserSettings;
-using static BarcodePrinter.Helpers.MessageBoxHelper;
 using Newtonsoft.Json;
 using static BarcodePrinter.Repositories.ProductsController;
 using System.Net.Http.Headers;
@@ -21,8 +20,6 @@ using System.Threading;
 using System.Text.RegularExpressions;
 using Task = System.Threading.Tasks.Task;
 using static BarcodePrinter.Models.PurchaseInboundJson;
-using static BarcodePrinter.Repositories.PrintersController;
-using static BarcodePrinter.Services.ApiSyncService;
 using static BarcodePrinter.ApiSyncSettings;
 
 #endregion

@@ -1,11 +1,10 @@
 namespace BarcodePrinter.Views
 {
-    using global::BarcodePrinter.Expressions;
     using global::BarcodePrinter.Helpers;
     using global::BarcodePrinter.Models;
-    using global::BarcodePrinter.Models.fc;
     using global::BarcodePrinter.Repositories;
     using global::BarcodePrinter.ViewModels;
+    using global::BarcodePrinter.WebService;
     using global::BarcodePrinter.Views.Forms;
     using System;
     using System.Collections.Generic;
@@ -495,7 +494,7 @@ namespace BarcodePrinter.Views
         /// </summary>
         protected void OnPropertyChanged(System.Linq.Expressions.Expression<Func<object>> property)
         {
-            var propertyName = property.Name<object>();
+            var propertyName = Utilities.Name(property);
             if (PropertyChanged != null)
             {
                 PropertyChanged(this, new PropertyChangedEventArgs(propertyName));

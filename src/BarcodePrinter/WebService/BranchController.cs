@@ -1,4 +1,3 @@
-using BarcodePrinter.Commons;
 using BarcodePrinter.Helpers;
 using BarcodePrinter.Models;
 using BarcodePrinter.Repositories;
