@@ -157,7 +157,7 @@ namespace BarcodePrinter
 
                         Repositories.UserTokenRepository tokenRepo = new Repositories.UserTokenRepository();
 
-                        if (!String.IsNullOrEmpty(tokenRepo.authorization))
+                        if (!String.IsNullOrEmpty(tokenRepo.authorization) && DateTime.Now <= tokenRepo.expire_in)
                         {
                             BarcodePrinter.WebService.POS_WebService.usertoken = tokenRepo;
                         }

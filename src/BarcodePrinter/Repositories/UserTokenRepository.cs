@@ -92,9 +92,7 @@ namespace BarcodePrinter.Repositories
             {
                 if (!string.IsNullOrEmpty(currentSetting.CliAccTkn))
                 {
-                    // The stored token gets a "Bearer " prefix here, while freshly requested
-                    // tokens are stored as received.
-                    authorization = "Bearer " + currentSetting.CliAccTkn;
+                    authorization = currentSetting.CliAccTkn;
                     refresh_token = currentSetting.CliRefTkn;
                     expire_in = currentSetting.CliValDte;
                 }

@@ -52,7 +52,7 @@ namespace BarcodePrinter.WebService
                 // sends no Authorization header.
                 if (granType == GrantType.none)
                 {
-                    httpClient.DefaultRequestHeaders.Add("Authorization", usertoken.authorization);
+                    httpClient.DefaultRequestHeaders.Add("Authorization", "Bearer " + usertoken.authorization);
                 }
 
             }
