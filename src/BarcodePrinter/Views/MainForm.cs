@@ -171,6 +171,7 @@ namespace BarcodePrinter.Views
                     ProductInfoControl.ProductWid = barcodeLabelVM.LabelTextVM.Product.ProductId;
                     BarcodeLayoutControl.BarcodeLabelVM = barcodeLabelVM;
                     BarcodeLayoutControl.LoadBarcodeLayout();
+                    RefreshPreview();
                     OnPropertyChanged(() => BarcodeLabelVM);
                 }
             }
