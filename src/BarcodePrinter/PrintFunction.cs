@@ -150,7 +150,14 @@ namespace BarcodePrinter
             PrintPreviewDialog pp = new PrintPreviewDialog() { Document = pd };
             pp.WindowState = FormWindowState.Maximized;
             pp.PrintPreviewControl.Zoom = 1;
-            ((ToolStripButton)((ToolStrip)pp.Controls[1]).Items[0]).Enabled = false; //Disable print button
+            // Disable print button: the first item of the dialog's ToolStrip, or of its ToolBar under Mono.
+            foreach (Control bar in pp.Controls)
+            {
+                if (bar is ToolStrip strip)
+                    strip.Items[0].Enabled = false;
+                if (bar is ToolBar toolBar)
+                    toolBar.Buttons[0].Enabled = false;
+            }
 
 
             pp.ShowDialog();

@@ -193,6 +193,7 @@ namespace BarcodePrinter
             var zplBarcodeType = new List<string>() ;
             switch (barcodeType)
             {
+                case Cobainsoft.Windows.Forms.BarcodeType.EAN13:
                 case Cobainsoft.Windows.Forms.BarcodeType.CODE39:
                      zplBarcodeType.Add("^BE");
                      zplBarcodeType.Add("25");
