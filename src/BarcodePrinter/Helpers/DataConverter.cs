@@ -84,7 +84,11 @@ namespace BarcodePrinter.Helpers
 
         public override object ConvertTo(ITypeDescriptorContext context, CultureInfo culture, object value, Type destType)
         {
-            DescriptionAttribute da = (DescriptionAttribute)Attribute.GetCustomAttribute(enumType.GetField(Enum.GetName(enumType, value)), typeof(DescriptionAttribute));
+            // A combination of flags has no member of its own, so it shows as the members' names.
+            string name = Enum.GetName(enumType, value);
+            if (name == null)
+                return value.ToString();
+            DescriptionAttribute da = (DescriptionAttribute)Attribute.GetCustomAttribute(enumType.GetField(name), typeof(DescriptionAttribute));
             if (da != null)
             {
                 return da.Description;
