@@ -116,11 +116,13 @@ namespace BarcodePrinter.Tests
         {
             Assert.True(StartWeb(out _));
             var main = OpenMain();
-            Settle(3500);
+            var status = Field<CustomStatusStrip>(main, "_statusStrip").Items["internetStatusLabel"];
+            for (int i = 0; i < 80 && !status.Text.EndsWith("Connected"); i++)
+                Settle(100);
 
             var branches = Field<ComboBox>(main, "cbBranchList");
             Assert.Equal(new[] { "Main Store - 10", "North Branch - 11", "South Branch - 12" }, branches.Items.Cast<Branch>().Select(b => b.DisplayName));
-            Assert.Equal("Internet Connectivity : Connected", Field<CustomStatusStrip>(main, "_statusStrip").Items["internetStatusLabel"].Text);
+            Assert.Equal("Internet Connectivity : Connected", status.Text);
             Assert.False(main.ProductInfoControl.btnEncodeProduct.Enabled);
 
             LabelTests.SearchAndPick(main, "juice", "Orange Juice 500ml");
@@ -149,8 +151,9 @@ namespace BarcodePrinter.Tests
                 search.Text = number;
                 if (enter)
                     Invoke(search, "OnKeyPress", new KeyPressEventArgs((char)Keys.Enter));
-                Settle(2500);
                 var grid = Field<DataGridView>(form, "dgvImport");
+                for (int i = 0; i < 50 && grid.Rows.Count == 0; i++)
+                    Settle(100);
                 if (grid.Rows.Count > 0)
                     grid.Rows[0].Selected = true;
                 Invoke(grid, "OnKeyDown", new KeyEventArgs(Keys.Return));
