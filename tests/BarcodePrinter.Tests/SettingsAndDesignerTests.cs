@@ -147,6 +147,33 @@ namespace BarcodePrinter.Tests
         }
 
         [Fact]
+        public void Designer_ClosingWithUnsavedChangesAsksFirst()
+        {
+            var designer = new DesignerForm();
+            int closes = 0;
+
+            var seen = Dialogs(() => designer.ShowDialog(), form =>
+            {
+                if (form is DesignerForm)
+                {
+                    Edit(Field<PropertyGrid>(form, "propertyGridLabelEditor"), "Size", 9f);
+                    closes++;
+                    form.Close();
+                    Assert.True(form.Visible);
+                    closes++;
+                    form.Close();
+                }
+                else
+                {
+                    Press(form, closes == 1 ? "No" : "Yes");
+                }
+            });
+
+            Assert.Equal(new[] { "DesignerForm", "Cancel changes?", "Cancel changes?" }, seen);
+            Assert.False(designer.Visible);
+        }
+
+        [Fact]
         public void Designer_NewLayoutCopiesTheSampleAtTheGivenSizeAndOpensIt()
         {
             var designer = new DesignerForm();

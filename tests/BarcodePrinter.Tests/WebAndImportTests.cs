@@ -136,6 +136,18 @@ namespace BarcodePrinter.Tests
             main.Dispose();
         }
 
+        [Fact]
+        public void WebStart_WithBranchSelectionDisabled_OffersOnlyTheSyncBranch()
+        {
+            StartTests.Setting("LockBranchSelection", "1");
+            Assert.True(StartWeb(out _));
+
+            var main = OpenMain();
+
+            Assert.Equal(new[] { 10 }, Field<ComboBox>(main, "cbBranchList").Items.Cast<Branch>().Select(b => b.BranchId));
+            main.Dispose();
+        }
+
         /// <summary>
         /// Imports through the Import menu: chooses the source, types the number, waits for the
         /// search, and presses Enter on the list.
