@@ -131,19 +131,17 @@ namespace BarcodePrinter.Helpers
 
         /// <summary>
         /// Re-reads the controls' bindings to a source when it reports a change. Mono's bindings do
-        /// not listen to INotifyPropertyChanged themselves. Returns the handler, to detach it.
+        /// not listen to INotifyPropertyChanged themselves.
         /// </summary>
-        public static PropertyChangedEventHandler ReadBindingsOnChange(INotifyPropertyChanged source, params Control[] controls)
+        public static void ReadBindingsOnChange(INotifyPropertyChanged source, params Control[] controls)
         {
-            PropertyChangedEventHandler handler = (s, e) =>
+            source.PropertyChanged += (s, e) =>
             {
                 foreach (Control control in controls)
                     foreach (Binding binding in control.DataBindings)
                         if (binding.DataSource == source && binding.BindingMemberInfo.BindingField == e.PropertyName)
                             binding.ReadValue();
             };
-            source.PropertyChanged += handler;
-            return handler;
         }
 
         public static string ConvertPrice(string price)

@@ -31,22 +31,23 @@ namespace BarcodePrinter.ViewModels
             foreach (BaseBarcodeLabelModel model in BarcodeFormatPack.BaseBarcodeLabelModelList)
             {
                 Control control;
-                string member;
+                string member, text;
                 if (model is BarcodeModel)
                 {
                     control = new BarcodeControl { BarcodeType = (BarcodeType)(int)UserSettings.Instance.BarcodeType };
-                    member = "Data";
+                    member = text = "Data";
                 }
                 else
                 {
                     control = new Label { AutoSize = false, UseMnemonic = false };
                     member = "Text";
+                    text = model.LabelType.ToString();
                 }
                 // A context of its own keeps the bindings live while the control has no parent:
                 // imported labels are printed without ever being shown.
                 control.BindingContext = new BindingContext();
                 Utilities.BindObjectToControl(control, model);
-                control.DataBindings.Add(member, LabelTextVM, model is BarcodeModel ? "Data" : model.LabelType.ToString());
+                control.DataBindings.Add(member, LabelTextVM, text);
                 LabelControlList.Add(control);
             }
             Utilities.ReadBindingsOnChange(LabelTextVM, LabelControlList.ToArray());
