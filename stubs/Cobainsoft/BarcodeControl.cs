@@ -29,7 +29,8 @@ namespace Cobainsoft.Windows.Forms
 
         public BarcodeControl()
         {
-            SetStyle(ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true);
+            // No double buffer: under Mono a double-buffered control shows nothing once it is resized (zoom).
+            SetStyle(ControlStyles.ResizeRedraw, true);
             BackColor = Color.White;
         }
 
