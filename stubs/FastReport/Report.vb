@@ -64,13 +64,13 @@ Namespace FastReport
 
         ''' <summary>
         ''' Draws every object of the page that has a Text. Positions are in the template's 96 dpi pixels,
-        ''' drawn in points.
+        ''' times unit: 0.75 on a printer, drawn in points; 1 on a bitmap, drawn in its pixels (Mono places
+        ''' text on a bitmap in pixels whatever its PageUnit).
         ''' </summary>
-        Private Sub DrawPage(g As Graphics)
-            g.PageUnit = GraphicsUnit.Point
+        Private Sub DrawPage(g As Graphics, unit As Single)
             For Each item In template.Descendants().Where(Function(e) e.Attribute("Text") IsNot Nothing)
-                Dim box As New RectangleF(CSng(Val(item.@Left)) * 0.75F, CSng(Val(item.@Top)) * 0.75F,
-                                          CSng(Val(item.@Width)) * 0.75F, CSng(Val(item.@Height)) * 0.75F)
+                Dim box As New RectangleF(CSng(Val(item.@Left)) * unit, CSng(Val(item.@Top)) * unit,
+                                          CSng(Val(item.@Width)) * unit, CSng(Val(item.@Height)) * unit)
                 Using font = If(item.@Font Is Nothing, New Font("Arial", 8), CType(New FontConverter().ConvertFromInvariantString(item.@Font), Font))
                     g.DrawString(Fill(item.@Text), font, Brushes.Black, box)
                 End Using
@@ -87,7 +87,8 @@ Namespace FastReport
                 Dim remaining = PrintSettings.Copies
                 AddHandler document.PrintPage,
                     Sub(sender, e)
-                        DrawPage(e.Graphics)
+                        e.Graphics.PageUnit = GraphicsUnit.Point
+                        DrawPage(e.Graphics, 0.75F)
                         remaining -= 1
                         e.HasMorePages = remaining > 0
                     End Sub
@@ -102,7 +103,7 @@ Namespace FastReport
                 Using g = Graphics.FromImage(page)
                     g.Clear(Color.White)
                     g.ScaleTransform(2, 2)
-                    DrawPage(g)
+                    DrawPage(g, 1)
                 End Using
                 window.Controls.Add(New PictureBox With {.Image = page, .SizeMode = PictureBoxSizeMode.AutoSize})
                 ShowModal(window)
