@@ -72,6 +72,16 @@ namespace ZENMETEC.Tests
         }
 
         [Fact]
+        public void NavStream_OverACallersBuffer_HoldsTheImageByteForByte()
+        {
+            var buffer = new System.IO.MemoryStream();
+
+            new Printer().SetBC_EAN13(new NavStream(buffer), "590123412345", 10, 10, 200, 100, 288, true, false);
+
+            Assert.Equal("5901234123457", Decode(Band(new Bitmap(new System.IO.MemoryStream(buffer.ToArray())), 288, 70, 80), BarcodeFormat.EAN_13));
+        }
+
+        [Fact]
         public void AValueTheSymbologyRefusesEndsInTheEnginesException()
         {
             var stream = new ComMemoryStream();
@@ -80,6 +90,7 @@ namespace ZENMETEC.Tests
 
             Assert.Equal(0, stream.Length);
             Assert.Contains("ArgumentException", error.Message);
+            Assert.Throws<Exception>(() => new Printer().SetBC_EAN13(new System.IO.MemoryStream(), "590123412345", 10, 10, 200, 100, 72, true, false));
         }
     }
 }

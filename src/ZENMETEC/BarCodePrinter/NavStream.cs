@@ -17,9 +17,9 @@ namespace ZENMETEC.BarCodePrinter
 
         public NavStream()
         {
-            // Writes go through this UTF-8 writer, so bytes written via IStream.Write are decoded
-            // to text and re-encoded before they reach the buffer.
-            writer = new StreamWriter(stream, Encoding.UTF8);
+            // Text goes through this UTF-8 writer, with no byte order mark; bytes written via
+            // IStream.Write go to the buffer as they are.
+            writer = new StreamWriter(stream, new UTF8Encoding(false));
         }
 
         public NavStream(string content) : this()
@@ -32,12 +32,12 @@ namespace ZENMETEC.BarCodePrinter
         }
 
         /// <summary>
-        /// This constructor leaves the writer null, so IStream.Write and ReadStream fail on an
-        /// instance built this way.
+        /// Reads and writes the caller's buffer.
         /// </summary>
         public NavStream(MemoryStream _stream)
         {
             stream = _stream;
+            writer = new StreamWriter(stream, new UTF8Encoding(false));
         }
 
         public string ReadStream { 
@@ -95,14 +95,11 @@ namespace ZENMETEC.BarCodePrinter
                     return;
                 }
 
-                // Each chunk is decoded on its own, so a multi-byte UTF-8 sequence split across
-                // two writes is not reassembled.
-                char[] bytesWritten = Encoding.UTF8.GetChars(pv, 0, cb);
+                // Binary data such as an image is stored byte for byte, after any text still
+                // buffered in the writer.
+                writer.Flush();
+                stream.Write(pv, 0, cb);
 
-                writer.Write(bytesWritten);
-
-                // Reports cb, the input byte count, even though the stored byte count can differ
-                // after re-encoding.
                 Marshal.WriteInt32(pcbWritten, cb);
             }
         }

@@ -113,13 +113,14 @@ namespace ZENMETEC.BarCodePrinter.GhostScript
                     bmpStream.Dispose();
                     Marshal.FreeHGlobal(rwBytes);
 
-                    (comStream as System.IO.Stream).Position = 0;
+                    // A managed stream is rewound for its caller; a COM IStream keeps its position.
+                    if (comStream is System.IO.Stream managedStream)
+                        managedStream.Position = 0;
                 }
                 catch
                 {
-                    // Assigning here only replaces the local parameter; the caller's stream is not
-                    // changed.
-                    stream = new NavStream();
+                    // The caller's stream holds no complete image, so the error goes on to it.
+                    throw;
                 }
             }
             catch (Exception e)
