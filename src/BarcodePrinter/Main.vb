@@ -169,22 +169,22 @@ Public Class Main
                 dset.Tables.Add(dt)
 
                 'lap
-                Dim report As New Report
-                report.RegisterData(dset)
-                For i As Integer = 0 To dset.Tables.Count - 1
-                    report.GetDataSource(dset.Tables(i).TableName).Enabled = True
-                Next
-                report.Load(Application.StartupPath + "\Report\" + mauTempin)
+                Using report As New Report
+                    report.RegisterData(dset)
+                    For i As Integer = 0 To dset.Tables.Count - 1
+                        report.GetDataSource(dset.Tables(i).TableName).Enabled = True
+                    Next
+                    report.Load(Application.StartupPath + "\Report\" + mauTempin)
 
-                report.PrintSettings.Printer = cbo_Mayin.Text
-                ' The NumericUpDown text is converted implicitly to the copy count, e.g. "3" gives
-                ' 3 copies.
-                report.PrintSettings.Copies = txt_Solanin.Text
-                ' No print dialog is shown; the printer picked in cbo_Mayin is used directly.
-                report.PrintSettings.ShowDialog = False
+                    report.PrintSettings.Printer = cbo_Mayin.Text
+                    ' The NumericUpDown text is converted implicitly to the copy count, e.g. "3" gives
+                    ' 3 copies.
+                    report.PrintSettings.Copies = txt_Solanin.Text
+                    ' No print dialog is shown; the printer picked in cbo_Mayin is used directly.
+                    report.PrintSettings.ShowDialog = False
 
-                report.Print()
-                report.Dispose()
+                    report.Print()
+                End Using
             End If
         Catch ex As Exception
             MessageBox.Show("Lỗi In ấn :" + ex.Message, "Thong Bao", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -254,6 +254,7 @@ Public Class Main
             Dim path As String = Application.StartupPath + "\Report\" + mauTempin
             areport.Load(path)
             areport.Design()
+            areport.Dispose()
         Catch ex As Exception
             MessageBox.Show("Lỗi sửa mẫu in :" + ex.Message, "Thong Bao", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
@@ -287,20 +288,20 @@ Public Class Main
             sendThang.Rows(0)("KhoiLuong") = txt_Khoiluong.Text
 
             sendDs.Tables.Add(sendThang)
-            Dim report As New Report
-            report.RegisterData(sendDs)
-            Dim i As Integer
-            For i = 0 To sendDs.Tables.Count - 1
-                report.GetDataSource(sendDs.Tables(i).TableName).Enabled = True
-            Next
-            report.Load(Application.StartupPath + "\Report\" + mauTempin)
+            Using report As New Report
+                report.RegisterData(sendDs)
+                Dim i As Integer
+                For i = 0 To sendDs.Tables.Count - 1
+                    report.GetDataSource(sendDs.Tables(i).TableName).Enabled = True
+                Next
+                report.Load(Application.StartupPath + "\Report\" + mauTempin)
 
-            report.PrintSettings.Printer = cbo_Mayin.Text
-            report.PrintSettings.Copies = txt_Solanin.Text
-            report.PrintSettings.ShowDialog = False
-            ' Setup matches printing, but the report is previewed instead of sent to the printer.
-            report.Show()
-            report.Dispose()
+                report.PrintSettings.Printer = cbo_Mayin.Text
+                report.PrintSettings.Copies = txt_Solanin.Text
+                report.PrintSettings.ShowDialog = False
+                ' Setup matches printing, but the report is previewed instead of sent to the printer.
+                report.Show()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show("Lỗi sửa mẫu in :" + ex.Message, "Thong Bao", MessageBoxButtons.OK, MessageBoxIcon.Information)
