@@ -102,10 +102,10 @@ namespace BarcodePrinter
             int offsetY = 0;
             // At most 100 labels are drawn, whatever the total.
             int previewCount = controlsToPrint.Count < 100 ? controlsToPrint.Count : 100;
-            // With more than 3 labels, the height fits (labels / NumberPerRow) + 1 rows of height
-            // + 20. For example, height 100, 7 labels and 3 per row give 120 * 3 = 360. With 3 or
-            // fewer, one row of label height.
-            int bmpHeight = previewCount > 3 ? (barcodeHeight + 20) * ((previewCount / UserSettings.Instance.NumberPerRow) + 1) : barcodeHeight;
+            // With more labels than fit in one row, the height fits (labels / NumberPerRow) + 1
+            // rows of height + 20. For example, height 100, 7 labels and 3 per row give
+            // 120 * 3 = 360. With one row or less, one row of label height.
+            int bmpHeight = previewCount > UserSettings.Instance.NumberPerRow ? (barcodeHeight + 20) * ((previewCount / UserSettings.Instance.NumberPerRow) + 1) : barcodeHeight;
             Bitmap bmp = new Bitmap((barcodeWidth + 10) * UserSettings.Instance.NumberPerRow, bmpHeight);
 
             for (int qnty = 0; qnty < previewCount; qnty++)
@@ -161,6 +161,9 @@ namespace BarcodePrinter
 
 
             pp.ShowDialog();
+            pp.Dispose();
+            pd.Dispose();
+            bmp.Dispose();
 
             //Revert Label because scaled down.
             foreach (BarcodeLabelVM model in BarcodeLabelList)

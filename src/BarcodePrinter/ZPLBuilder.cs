@@ -83,8 +83,8 @@ namespace BarcodePrinter
                         {
                             Label lbl = (Label)control;
 
-                            // Font height in dots scales from point size; 10pt gives 32.
-                            var textHeight = lbl.Font.Size * 3.2;
+                            // Font height in whole dots scales from point size; 10pt gives 32.
+                            var textHeight = Math.Round(lbl.Font.Size * 3.2);
                             decimal textLine =1;
                             if (UserSettings.Instance.TextMultiline == true) 
 	                        {
@@ -103,19 +103,19 @@ namespace BarcodePrinter
                             zplBarCode += "^FO" + (GetFieldOriginX(lbl) + orighLeft) + "," + ((lbl.Location.Y * 2) + 8) + " \n";
 
                             string specialChars = "~^";
+                            string text = lbl.Text;
                             // ~ and ^ are ZPL command prefixes, so field text containing them is
-                            // sent with ^FH as _ followed by hex bytes.
-                            if (lbl.Text.IndexOfAny(specialChars.ToCharArray()) != -1)
+                            // sent with ^FH as _ followed by hex bytes; the on-screen text stays.
+                            if (text.IndexOfAny(specialChars.ToCharArray()) != -1)
                             {
                                 zplBarCode += "^FH";
                                 foreach (char ch in specialChars)
                                 {
-                                    // This also rewrites the on-screen label text.
-                                    lbl.Text = lbl.Text.Replace(ch.ToString(), GetHexEquivalent(ch.ToString()));
+                                    text = text.Replace(ch.ToString(), GetHexEquivalent(ch.ToString()));
                                 }  
                             }
 
-                            zplBarCode += "^FD" + lbl.Text + "^FS \n";
+                            zplBarCode += "^FD" + text + "^FS \n";
                         }
                         //if the control is barcode
                         else if (control is Cobainsoft.Windows.Forms.BarcodeControl)
@@ -130,7 +130,7 @@ namespace BarcodePrinter
                             double yReference = (barcode.Location.Y * 2) + 24;
                             zplBarCode += "^FO" + xReference + "," + yReference + "\n";
                             // The third entry is inserted before the height, giving the extra
-                            // parameter UPC-E's command takes.
+                            // parameter Code 39's command takes.
                             zplBarCode += zplBarcodeType[0] + "N," + zplBarcodeType[2] + (barcode.Height + 10) + ",Y,N \n";
                             // The fourth entry prefixes the data with a Code 128 subset code,
                             // selecting subset C or B.
@@ -157,9 +157,9 @@ namespace BarcodePrinter
             switch (label.TextAlign)
             {
                 case ContentAlignment.TopLeft:
-                    return (label.Location.X + 5);
+                    return ((label.Location.X * 2) + 5);
                 case ContentAlignment.TopCenter:
-                    return (label.Location.X);
+                    return (label.Location.X * 2);
                 default:
                     return (((labelWidth - label.Width))*2);
             }
@@ -194,13 +194,18 @@ namespace BarcodePrinter
             switch (barcodeType)
             {
                 case Cobainsoft.Windows.Forms.BarcodeType.EAN13:
-                case Cobainsoft.Windows.Forms.BarcodeType.CODE39:
                      zplBarcodeType.Add("^BE");
                      zplBarcodeType.Add("25");
                      zplBarcodeType.Add("");
                      zplBarcodeType.Add("");
                     break;
                 case Cobainsoft.Windows.Forms.BarcodeType.UPC_E:
+                    zplBarcodeType.Add("^B9");
+                    zplBarcodeType.Add("25");
+                    zplBarcodeType.Add("");
+                    zplBarcodeType.Add("");
+                    break;
+                case Cobainsoft.Windows.Forms.BarcodeType.CODE39:
                     zplBarcodeType.Add("^B3");
                     zplBarcodeType.Add("8");
                     zplBarcodeType.Add("N,");

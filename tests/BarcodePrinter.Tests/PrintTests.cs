@@ -42,6 +42,7 @@ namespace BarcodePrinter.Tests
             Assert.Equal(new[] { 3, 3, 1 }, jobs.Select(job => Count(job, "^BC")));
             Assert.Equal(new[] { 2, 0, 0 }, jobs.Select(job => Count(job, "^FDFresh Milk 1L^FS")));
             Assert.Equal(new[] { 1, 3, 1 }, jobs.Select(job => Count(job, "^FDPotato Chips 60g^FS") + Count(job, "^FDOrange Juice 500ml^FS")));
+            Assert.Contains("^CF0,22,22 \n^FB232,1,0,L\n^FO9,10 \n^FDFresh Milk 1L^FS", jobs[0]);
             Assert.Contains("^FDP75.00^FS", jobs[0]);
             Assert.Contains("^FD>;480001234567^FS", jobs[0]);
             Assert.Contains("^FD>;480001234568^FS", jobs[2]);
@@ -64,6 +65,31 @@ namespace BarcodePrinter.Tests
         }
 
         [Fact]
+        public void Print_SendsCaretsInTheTextEscapedEachTimeAndKeepsTheLabelsText()
+        {
+            var main = OpenMain();
+            Dialogs(() => main.ProductInfoControl.btnEncodeProduct.PerformClick(), form =>
+            {
+                var boxes = form.Controls.OfType<TextBox>().ToList();
+                boxes[0].Text = "Jam ^ Co";
+                boxes[1].Text = "150";
+                boxes[2].Text = "200000000019";
+                Press(form, "OK");
+            });
+            LabelTests.Add(main, 1);
+
+            var jobs = PrintedJobs(() =>
+            {
+                for (int i = 0; i < 2; i++)
+                    Dialogs(() => Field<Button>(main, "btnPrint").PerformClick(), form => Press(form, "No"));
+            }, 2);
+
+            Assert.All(jobs, job => Assert.Contains("^FH^FDJam _5E Co^FS", job));
+            Assert.Equal(new[] { new[] { "Jam ^ Co", "1" } }, LabelTests.Rows(main));
+            main.Dispose();
+        }
+
+        [Fact]
         public void PrintPreview_ShowsTheLabelsInRowsOfNumberPerRow()
         {
             var main = PendingList();
@@ -81,6 +107,14 @@ namespace BarcodePrinter.Tests
             Assert.Equal(130 * 3, paper.Width);
             Assert.Equal(100 * 3, paper.Height);
             Assert.False(printEnabled);
+            main.Dispose();
+
+            StartTests.Setting("NumberPerRow", "1");
+            main = OpenMain();
+            LabelTests.SearchAndPick(main, "milk", "Fresh Milk 1L");
+            LabelTests.Add(main, 2);
+            Dialogs(() => Field<Button>(main, "btnPrintPreview").PerformClick(), form => paper = ((PrintPreviewDialog)form).Document.DefaultPageSettings.PaperSize);
+            Assert.Equal((80 + 20) * 3, paper.Height);
             main.Dispose();
         }
     }
