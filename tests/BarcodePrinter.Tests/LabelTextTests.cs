@@ -25,6 +25,11 @@ namespace BarcodePrinter.Tests
 
             chips.EditableProductPrice = "12.349";
             Assert.Equal("P12.34  P66.00", chips.ProductPrice);
+
+            var samePriceNoPromotion = new Models.Product(1003, chips.Branch) { PromotionQuantity = 0 };
+            chips = Label(1003);
+            chips.Update(samePriceNoPromotion);
+            Assert.Equal("P25.00", chips.ProductPrice);
         }
 
         [Fact]

@@ -120,6 +120,15 @@ namespace BarcodePrinter.Tests
                     Invoke(name, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 22, 9, 0));
                     moved = name.Location;
                     Edit(Field<PropertyGrid>(form, "propertyGridLabelEditor"), "Size", 9f);
+
+                    var other = panel.Controls["OtherInformation"];
+                    Invoke(other, "OnDoubleClick", EventArgs.Empty);
+                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, 84, 5, 0));
+                    Invoke(other, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 84, 5, 0));
+                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 86, 5, 0));
+                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 88, 5, 0));
+                    Invoke(other, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 88, 5, 0));
+                    Edit(Field<PropertyGrid>(form, "propertyGridLabelEditor"), "Location", new Point(10, 60));
                     Field<Button>(form, "saveButton").PerformClick();
                 }
                 else if (form is SaveFormatForm)
@@ -144,6 +153,9 @@ namespace BarcodePrinter.Tests
             Assert.Equal(1, saved.Scale);
             Assert.Equal(moved, productName.Location);
             Assert.Equal(9f, productName.Font.Size);
+            BaseBarcodeLabelModel otherInformation = saved.BaseBarcodeLabelModelList.Single(m => m.LabelType == LabelEnum.OtherInformation);
+            Assert.Equal(88, otherInformation.Width);
+            Assert.Equal(new Point(10, 60), otherInformation.Location);
         }
 
         [Fact]

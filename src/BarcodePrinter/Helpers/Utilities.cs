@@ -78,8 +78,8 @@ namespace BarcodePrinter.Helpers
             {
                 var memberExpression = (MemberExpression)expression;
                 // The result of this recursive call is not used; only the last member name is
-                // returned, so a.b.c gives "c".
-                var supername = GetMemberName(memberExpression.Expression);
+                // returned, so a.b.c gives "c". A static member has no instance expression.
+                var supername = memberExpression.Expression == null ? null : GetMemberName(memberExpression.Expression);
                 return memberExpression.Member.Name;
             }
 

@@ -30,8 +30,10 @@ namespace BarcodePrinter.ViewModels
                 product = value;
 
                 // These derived values read the product field, so it has to be assigned before
-                // they run. A null value would throw on the BranchCode read below.
+                // they run. A null value would throw on the BranchCode read below. ProductPrice is
+                // rebuilt even when the price text is unchanged, as the second price may differ.
                 EditableProductPrice = DisplayPrice();
+                ProductPrice = EditableProductPrice;
                 ProductName = ProductDisplayName();
                 BranchCode = value.BranchCode;
                 OtherInformation = GenerateOtherInformation();
@@ -383,7 +385,7 @@ namespace BarcodePrinter.ViewModels
         public string DisplayMemo()
         {
             //first priority get from whole sale | wholesale > promo
-            if (UserSettings.Instance.DisplayWholeSalePrice)
+            if (promoQtyCompatible && UserSettings.Instance.DisplayWholeSalePrice)
             {
                 // "RP" is padded to 20 characters so the second caption sits roughly over the
                 // second price on the line.

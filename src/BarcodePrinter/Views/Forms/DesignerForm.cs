@@ -117,12 +117,12 @@ namespace BarcodePrinter.Views.Forms
                 var width = _barcodeLayoutControl.panel.Width - control.Width - 2;
                 var height = _barcodeLayoutControl.panel.Height - control.Height - 2;
                 // An out-of-range move is undone by restoring the previous Location on the model.
-                if (point.X > _barcodeLayoutControl.Left || point.X > width || point.X < 0)
+                if (point.X < _barcodeLayoutControl.Left || point.X > width || point.X < 0)
                 {
                     _selectedLabel.Location = (Point)e.OldValue;
                     return;
                 }
-                if (point.Y > _barcodeLayoutControl.Top || point.Y > height || point.Y < 0)
+                if (point.Y < _barcodeLayoutControl.Top || point.Y > height || point.Y < 0)
                 {
                     _selectedLabel.Location = (Point)e.OldValue;
                     return;
@@ -584,7 +584,7 @@ namespace BarcodePrinter.Views.Forms
             if (_isPressed)
             {
                 // The new position is the current position plus the cursor delta since MouseDown.
-                // _lastCursorPosition is only set on press.
+                // _lastCursorPosition is set on press, and again as a right or bottom edge moves.
                 int newLeft = ((Control)sender).Left + (e.X - _lastCursorPosition.X);
                 int newTop = ((Control)sender).Top + (e.Y - _lastCursorPosition.Y);
                 if (!_mouseResize)
@@ -616,6 +616,8 @@ namespace BarcodePrinter.Views.Forms
                         width = width + (e.X - _lastCursorPosition.X);
                         if (width > panelWidth)
                             return;
+                        // The right edge follows the cursor, so the next move adds only its own step.
+                        _lastCursorPosition.X = e.X;
                     }
                     else if (mouseTop)
                     {
@@ -630,6 +632,7 @@ namespace BarcodePrinter.Views.Forms
                         height = height + (e.Y - _lastCursorPosition.Y);
                         if (height > panelHeight)
                             return;
+                        _lastCursorPosition.Y = e.Y;
                     }
                 }
                 ((Control)sender).Height = height;
