@@ -112,6 +112,29 @@ namespace BarcodePrinter.Tests
         }
 
         [Fact]
+        public void Search_TakesTheTextWholeAndFindsAProductAgain()
+        {
+            Assert.True(StartWeb(out _));
+            var repo = new ProductsRepository();
+
+            Assert.Empty(Aside(() => repo.GetProducts("Milk & Co", InitialSearchBy.ProductName).Result));
+            for (int i = 0; i < 2; i++)
+                Assert.Equal("Fresh Milk 1L", Aside(() => repo.GetProducts("milk", InitialSearchBy.ProductName).Result).Single().ProductName);
+        }
+
+        [Fact]
+        public void WebStart_WhenTheBranchesCannotBeHadAgain_OffersTheOnesReadAtStart()
+        {
+            Assert.True(StartWeb(out _));
+            WebService.POS_WebService.usertoken.authorization = "revoked";
+
+            var main = OpenMain();
+
+            Assert.Equal(new[] { 10, 11, 12 }, Field<ComboBox>(main, "cbBranchList").Items.Cast<Branch>().Select(b => b.BranchId));
+            main.Dispose();
+        }
+
+        [Fact]
         public void WebStart_ShowsTheServicesBranchesAndRepricesAPickedProductForAnotherBranch()
         {
             Assert.True(StartWeb(out _));

@@ -122,7 +122,7 @@ namespace BarcodePrinter.Repositories
                 // in one page, or 1000 when the total is unknown.
                 this.branches = await PullDataAsync<BranchJson>(APICmdHelper.branch_list, Ctx);
 
-                int itemTotal = branches?.values.meta.pagination.total ?? 0;
+                int itemTotal = branches?.values?.meta?.pagination?.total ?? 0;
 
                 string url = APICmdHelper.branch_list + string.Format(APICmdHelper.per_page_without_pagination, itemTotal > 0 ? itemTotal : 1000);
 

@@ -110,9 +110,7 @@ namespace BarcodePrinter.Repositories
                         break;
                 }
                 var strResult = await PullSingleDataAsync(url, Ctx);
-                // The result is parsed before the null check, so a null response throws and the
-                // method quietly returns null without showing the message.
-                JObject json = JObject.Parse(strResult);
+                JObject json = strResult == null ? null : JObject.Parse(strResult);
 
                 if (strResult == null || Ctx.IsCancellationRequested)
                 {
@@ -144,7 +142,7 @@ namespace BarcodePrinter.Repositories
 
                     return json;
                 }
-                else if (json["errors"]["show.failed"].ToString().Length > 0)
+                else if (json["errors"]?["show.failed"]?.ToString().Length > 0)
                 {
                     MessageBox.Show(json["errors"]["show.failed"].ToString());
                     return null;

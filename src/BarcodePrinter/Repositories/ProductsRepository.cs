@@ -76,27 +76,27 @@ namespace BarcodePrinter.Repositories
                     // With empty criteria this asks for the plain product list; otherwise the same
                     // criterion fills all five placeholders of the combined search.
                     case InitialSearchBy.All:
-                        initialQuery = string.IsNullOrEmpty(critera) ? string.Format(APICmdHelper.product_list, critera) : string.Format(APICmdHelper.product_search_all, critera, critera, critera, critera, critera);
+                        initialQuery = string.IsNullOrEmpty(critera) ? string.Format(APICmdHelper.product_list, critera) : string.Format(APICmdHelper.product_search_all, Enumerable.Repeat(Uri.EscapeDataString(critera), 5).ToArray());
                         break;
 
                     case InitialSearchBy.ProductName:
-                        initialQuery = string.Format(APICmdHelper.product_search_name, critera);
+                        initialQuery = string.Format(APICmdHelper.product_search_name, Uri.EscapeDataString(critera));
                         break;
 
                     case InitialSearchBy.Description:
-                        initialQuery = string.Format(APICmdHelper.product_search_desc, critera);
+                        initialQuery = string.Format(APICmdHelper.product_search_desc, Uri.EscapeDataString(critera));
                         break;
 
                     case InitialSearchBy.ChineseName:
-                        initialQuery = string.Format(APICmdHelper.product_search_chinesename, critera);
+                        initialQuery = string.Format(APICmdHelper.product_search_chinesename, Uri.EscapeDataString(critera));
                         break;
 
                     case InitialSearchBy.StockNo:
-                        initialQuery = string.Format(APICmdHelper.product_search_stockno, critera);
+                        initialQuery = string.Format(APICmdHelper.product_search_stockno, Uri.EscapeDataString(critera));
                         break;
 
                     case InitialSearchBy.Barcode:
-                        initialQuery = string.Format(APICmdHelper.product_search_barcodes, critera);
+                        initialQuery = string.Format(APICmdHelper.product_search_barcodes, Uri.EscapeDataString(critera));
                         break;
                 }
 
@@ -247,27 +247,27 @@ namespace BarcodePrinter.Repositories
                         // one of the five fields matches.
                         string queryString = "name={0}&description={0}&chinese_name={0}&stock_no={0}&barcode={0}";
 
-                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, Uri.EscapeDataString(critera)), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ProductName:
-                        query = string.Format(APICmdHelper.barcode_printer, "name=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "name=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Description:
-                        query = string.Format(APICmdHelper.barcode_printer, "description=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "description=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ChineseName:
-                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + critera, ApiSyncSettings.ItemsPerPage);
+                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.StockNo:
-                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Barcode:
-                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
                         break;
                 }
 
@@ -296,11 +296,10 @@ namespace BarcodePrinter.Repositories
                             _receivedDateDictionary = new Dictionary<long, string>();
                             foreach (var rec in ps.ReceivedDates)
                             {
-                                // Looking up by rec.Branch finds the first entry for that branch.
-                                // A second entry with the same branch makes Add throw, and the
-                                // outer catch then turns the whole search into null.
+                                // Looking up by rec.Branch finds the first entry for that branch,
+                                // so a second entry for the same branch keeps the first date.
                                 var recDateInt = ps.ReceivedDates.FirstOrDefault(b => b.Branch == rec.Branch).Received_Date;
-                                _receivedDateDictionary.Add(rec.Branch, recDateInt);
+                                _receivedDateDictionary[rec.Branch] = recDateInt;
                             }
 
                             // The values are reset for each product so codes from the previous
@@ -317,11 +316,9 @@ namespace BarcodePrinter.Repositories
                             if (ps.Barcodes.data.Count > 2)
                                 clientbarcode2 = ps.Barcodes.data[ 2].Code;
 
-                            // This reads index 0 without a count check, so a product with no
-                            // barcodes throws here. Add also throws if the barcode is already
-                            // stored, including from an earlier search in this instance. Either
-                            // way, the catch returns null for the whole list.
-                            _branchReceivedDateDictionary.Add(ps.Barcodes.data[ 0].Code, _receivedDateDictionary);
+                            // Keyed by the first barcode ("" when there is none); a barcode
+                            // stored by an earlier search in this instance gets the new dates.
+                            _branchReceivedDateDictionary[barcode] = _receivedDateDictionary;
 
                             var productTemp = new Models.Product()
                             {

@@ -577,7 +577,7 @@ namespace BarcodePrinter.Views
         //     BACKGROUNG WORKER
         // -------------------------------------------------------------------------------------
 
-        private async void BackgroundWorker1_DoWork(object sender, DoWorkEventArgs e)
+        private void BackgroundWorker1_DoWork(object sender, DoWorkEventArgs e)
         {
             e.Result = false;
 

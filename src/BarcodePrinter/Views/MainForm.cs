@@ -74,8 +74,8 @@ namespace BarcodePrinter.Views
                 ApiSyncSettings.apiTokenSrc = new CancellationTokenSource();
 
             // Polls every 3 seconds until the connection is reported up, then stops. Errors inside
-            // a pass are swallowed so the loop keeps going. The status label is set from whatever
-            // thread the continuation resumes on.
+            // a pass are swallowed so the loop keeps going. Both callers start it on the UI thread,
+            // where each pass resumes to set the status label.
             do
             {
                 try
@@ -92,12 +92,16 @@ namespace BarcodePrinter.Views
         }
 
         /// <summary>
-        /// Raised by NetworkChange on a worker thread. The product panel update is marshalled
-        /// through InvalidateProductControl, but the status label text is set directly from this
-        /// handler.
+        /// Raised by NetworkChange on a worker thread, and handed on to the UI thread, where the
+        /// status label is set and the polling task resumes.
         /// </summary>
         private async void NetworkStatusChanged(object sender, NetworkAvailabilityEventArgs e)
         {
+            if (this.InvokeRequired)
+            {
+                this.BeginInvoke(new Action(() => NetworkStatusChanged(sender, e)));
+                return;
+            }
             if (e.IsAvailable && UserSettings.UseWebApi)
             {
                 // A token source that has already been cancelled cannot be reused, so a fresh one
@@ -193,8 +197,9 @@ namespace BarcodePrinter.Views
                 if (result == DialogResult.Yes)
                 {
                     // A new BindingList replaces the old one, so the ListChanged handler attached
-                    // in MainForm_Load is not attached to it.
+                    // in MainForm_Load is attached to it again.
                     BarcodeLabelList = new BindingList<BarcodeLabelVM>(BarcodeLabelList.Where(x => !x.LabelTextVM.Product.ProductId.Equals(BarcodeLabelVM.LabelTextVM.Product.ProductId)).ToList());
+                    BarcodeLabelList.ListChanged += BarcodeLabelList_ListChanged;
 
                     ListViewItem itemToDelete1 = PendingProductsListView.Items.Cast<ListViewItem>().FirstOrDefault(l => l.Tag.ToString() == BarcodeLabelVM.LabelTextVM.Data);
                     PendingProductsListView.Items.Remove(itemToDelete1);
@@ -370,10 +375,10 @@ namespace BarcodePrinter.Views
                 try
                 {
                     // Run on the thread pool and waited on, so the form blocks until the branches
-                    // arrive. Any failure is swallowed and leaves BranchList null.
+                    // arrive. When they cannot be had again, the ones read at start are used.
                     Task.Run(async () =>
                     {
-                        var brList = await BranchesController.GetBranches();
+                        var brList = await BranchesController.GetBranches() ?? BranchesController.branchList.Values.ToList();
                         if (UserSettings.Instance.LockBranchSelection)
                         {
                             // With branch selection locked, only the sync branch is offered.
@@ -613,6 +618,7 @@ namespace BarcodePrinter.Views
                 BarcodeLabelVM = vm;
                 AddToListView(BarcodeLabelVM, true);
             }
+            importForm.Dispose();
 
             DefaultDisplay();
         }
@@ -660,6 +666,7 @@ namespace BarcodePrinter.Views
             {
                 SettingsForm formSettings = new SettingsForm();
                 formSettings.ShowDialog();
+                formSettings.Dispose();
 
                 if (formSettings.hasChanges)
                 {
@@ -672,6 +679,7 @@ namespace BarcodePrinter.Views
                 DesignerForm formDesigner = new DesignerForm();
 
                 formDesigner.ShowDialog();
+                formDesigner.Dispose();
                 if (formDesigner.RestartFlag)
                 {
                     restartFlag = true;

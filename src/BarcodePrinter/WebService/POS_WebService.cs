@@ -121,7 +121,7 @@ namespace BarcodePrinter.WebService
                 // into null, so the else branch below is never reached.
                 result.EnsureSuccessStatusCode();
                 if (result.IsSuccessStatusCode)
-                    return result.RequestMessage.Content.ToString();
+                    return await result.Content.ReadAsStringAsync();
                 else
                     return null;
             }
@@ -237,6 +237,9 @@ namespace BarcodePrinter.WebService
                 POS_HttpClient.httpClient.CancelPendingRequests();
                 throw;
             }
+            // A failed status or a network error is this request's own, so it returns null and
+            // leaves the other callers' requests running.
+            catch (System.Net.Http.HttpRequestException ex) { }
             catch (System.Exception ex)
             {
                 // Any other failure also cancels all pending requests on the shared client,
@@ -267,11 +270,11 @@ namespace BarcodePrinter.WebService
 
         /// <summary>
         /// Does not call SetDefaultHeaders, so it reuses whatever headers and Url the previous
-        /// request left; on failure it returns an empty response object instead of null.
+        /// request left; on failure or cancellation it returns null.
         /// </summary>
         public async static Task<HttpResponseMessage> PatchAsync(string url, string data, CancellationToken ctx)
         {
-            HttpResponseMessage response = new HttpResponseMessage();
+            HttpResponseMessage response = null;
             try
             {
                 using (HttpRequestMessage RequestMessage = new HttpRequestMessage(new HttpMethod("PATCH"), Url + url))
@@ -300,7 +303,7 @@ namespace BarcodePrinter.WebService
         /// </summary>
         public async static Task<HttpResponseMessage> PatchAsync(string url, HttpContent data, CancellationToken ctx)
         {
-            HttpResponseMessage response = new HttpResponseMessage();
+            HttpResponseMessage response = null;
             try
             {
                 using (HttpRequestMessage RequestMessage = new HttpRequestMessage(new HttpMethod("PATCH"), Url + url))
