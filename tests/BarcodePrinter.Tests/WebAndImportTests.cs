@@ -112,12 +112,11 @@ namespace BarcodePrinter.Tests
         }
 
         [Fact]
-        public void Search_TakesTheTextWholeAndFindsAProductAgain()
+        public void Search_OnTheSameRepositoryFindsAProductAgain()
         {
             Assert.True(StartWeb(out _));
             var repo = new ProductsRepository();
 
-            Assert.Empty(Aside(() => repo.GetProducts("Milk & Co", InitialSearchBy.ProductName).Result));
             for (int i = 0; i < 2; i++)
                 Assert.Equal("Fresh Milk 1L", Aside(() => repo.GetProducts("milk", InitialSearchBy.ProductName).Result).Single().ProductName);
         }

@@ -241,7 +241,9 @@ namespace BarcodePrinter.Repositories
 
                 UserAccessTokenJson userAccessTokenJson = await POS_WebService.PostAsync<UserAccessTokenJson>("", tokenPayload, GrantType.client_credentials, Ctx);
 
-                if (userAccessTokenJson == null)
+                // A response without a token is no refresh either, so the caller falls back to a
+                // new request.
+                if (userAccessTokenJson == null || userAccessTokenJson.token == null)
                 {
                     //No server response or invalid client_id and client secret.
                     MessageBox.Show("Refresh token: No server response or invalid client credentials.");
