@@ -45,6 +45,18 @@ namespace BarcodePrinter.Tests
             return Dialogs(() => main.ProductInfoControl.btnAdd.PerformClick(), form => { if (form.Controls.OfType<Button>().Any(b => b.Text == "Yes")) Press(form, "Yes"); });
         }
 
+        /// <summary>Fills Encode Product's boxes in order (name, price, barcode, other info) and presses OK.</summary>
+        internal static void Encode(MainForm main, params string[] fields)
+        {
+            Dialogs(() => main.ProductInfoControl.btnEncodeProduct.PerformClick(), form =>
+            {
+                var boxes = form.Controls.OfType<TextBox>().ToList();
+                for (int i = 0; i < fields.Length; i++)
+                    boxes[i].Text = fields[i];
+                Press(form, "OK");
+            });
+        }
+
         internal static string Text(BarcodeLabelVM label, string name) => label.LabelControlList.Single(c => c.Name == name).Text;
 
         internal static string[][] Rows(MainForm main) =>
@@ -178,15 +190,7 @@ namespace BarcodePrinter.Tests
         {
             var main = OpenMain();
 
-            Dialogs(() => main.ProductInfoControl.btnEncodeProduct.PerformClick(), form =>
-            {
-                var boxes = form.Controls.OfType<TextBox>().ToList();
-                boxes[0].Text = "Home Made Jam";
-                boxes[1].Text = "150";
-                boxes[2].Text = "200000000019";
-                boxes[3].Text = "JAM-01";
-                Press(form, "OK");
-            });
+            Encode(main, "Home Made Jam", "150", "200000000019", "JAM-01");
             Add(main, 2);
 
             Assert.Equal(new[] { new[] { "Home Made Jam", "2" } }, Rows(main));

@@ -68,14 +68,7 @@ namespace BarcodePrinter.Tests
         public void Print_SendsCaretsInTheTextEscapedEachTimeAndKeepsTheLabelsText()
         {
             var main = OpenMain();
-            Dialogs(() => main.ProductInfoControl.btnEncodeProduct.PerformClick(), form =>
-            {
-                var boxes = form.Controls.OfType<TextBox>().ToList();
-                boxes[0].Text = "Jam ^ Co";
-                boxes[1].Text = "150";
-                boxes[2].Text = "200000000019";
-                Press(form, "OK");
-            });
+            LabelTests.Encode(main, "Jam ^ Co", "150", "200000000019");
             LabelTests.Add(main, 1);
 
             var jobs = PrintedJobs(() =>

@@ -101,6 +101,19 @@ namespace BarcodePrinter.Tests
             Assert.Equal(value, converter.ConvertFrom(null, null, converter.ConvertTo(null, null, value, typeof(string))));
         }
 
+        /// <summary>
+        /// Hovers the control at the first point, presses there, moves through the others with the
+        /// button down, and releases at the last.
+        /// </summary>
+        private static void Drag(Control control, params Point[] path)
+        {
+            Invoke(control, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, path[0].X, path[0].Y, 0));
+            Invoke(control, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, path[0].X, path[0].Y, 0));
+            foreach (Point point in path.Skip(1))
+                Invoke(control, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, point.X, point.Y, 0));
+            Invoke(control, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, path.Last().X, path.Last().Y, 0));
+        }
+
         [Fact]
         public void Designer_SavesAMovedAndResizedLabelUnderANewNameThatReadsBack()
         {
@@ -114,20 +127,13 @@ namespace BarcodePrinter.Tests
                     var panel = Field<Views.BarcodeLayoutControl>(form, "_barcodeLayoutControl").panel;
                     var name = panel.Controls["ProductName"];
                     Invoke(name, "OnDoubleClick", EventArgs.Empty);
-                    Invoke(name, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, 20, 6, 0));
-                    Invoke(name, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 20, 6, 0));
-                    Invoke(name, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 22, 9, 0));
-                    Invoke(name, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 22, 9, 0));
+                    Drag(name, new Point(20, 6), new Point(22, 9));
                     moved = name.Location;
                     Edit(Field<PropertyGrid>(form, "propertyGridLabelEditor"), "Size", 9f);
 
                     var other = panel.Controls["OtherInformation"];
                     Invoke(other, "OnDoubleClick", EventArgs.Empty);
-                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, 84, 5, 0));
-                    Invoke(other, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 84, 5, 0));
-                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 86, 5, 0));
-                    Invoke(other, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 0, 88, 5, 0));
-                    Invoke(other, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 88, 5, 0));
+                    Drag(other, new Point(84, 5), new Point(86, 5), new Point(88, 5));
                     Edit(Field<PropertyGrid>(form, "propertyGridLabelEditor"), "Location", new Point(10, 60));
                     Field<Button>(form, "saveButton").PerformClick();
                 }

@@ -239,6 +239,8 @@ namespace BarcodePrinter.Repositories
                 string query = "";
 
                 Ctx.ThrowIfCancellationRequested();
+                // The text goes into the query string, so &, # and spaces stay part of it.
+                critera = Uri.EscapeDataString(critera);
 
                 switch (searchBy)
                 {
@@ -247,27 +249,27 @@ namespace BarcodePrinter.Repositories
                         // one of the five fields matches.
                         string queryString = "name={0}&description={0}&chinese_name={0}&stock_no={0}&barcode={0}";
 
-                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, Uri.EscapeDataString(critera)), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, critera), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ProductName:
-                        query = string.Format(APICmdHelper.barcode_printer, "name=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "name=" + critera, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Description:
-                        query = string.Format(APICmdHelper.barcode_printer, "description=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "description=" + critera, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ChineseName:
-                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
+                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + critera, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.StockNo:
-                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + critera, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Barcode:
-                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + Uri.EscapeDataString(critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + critera, ApiSyncSettings.ItemsPerPage);
                         break;
                 }
 
