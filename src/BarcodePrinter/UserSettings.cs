@@ -451,11 +451,18 @@ namespace BarcodePrinter
             // writes the singleton's values.
             foreach (var property in typeof(UserSettings).GetProperties().Where(x=> x.PropertyType != typeof(UserSettings) && (settingsToSave.Count==0 || settingsToSave.Contains(x.Name))))
             {
-                var element = _elements.FirstOrDefault(
-                    x =>
-                        x.Name ==
-                        GetEnumDescription(
-                            _sourceEnum: property.GetCustomAttributes(typeof(SettingAttribute), true).Cast<SettingAttribute>().Single().Type));
+                string section = GetEnumDescription(
+                            _sourceEnum: property.GetCustomAttributes(typeof(SettingAttribute), true).Cast<SettingAttribute>().Single().Type);
+                var element = _elements.FirstOrDefault(x => x != null && x.Name == section);
+                // A file or section that was missing at startup is created here.
+                if (element == null)
+                {
+                    if (_xmlDoc == null)
+                        _xmlDoc = new XDocument(new XElement("Setting"));
+                    element = new XElement(section);
+                    _xmlDoc.Root.Add(element);
+                    _elements.Add(element);
+                }
                 
                 if (property.PropertyType == typeof(bool))
                 {

@@ -70,6 +70,29 @@ namespace BarcodePrinter.Tests
             Assert.Equal(before, File.ReadAllText(SettingsFile));
         }
 
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void Save_WritesASettingsFileOrSectionThatWasMissingAtStart(bool wholeFile)
+        {
+            if (wholeFile)
+            {
+                // As at a start without the file: no document was ever read.
+                File.Delete(SettingsFile);
+                typeof(UserSettings).GetField("_xmlDoc", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).SetValue(null, null);
+            }
+            else
+                File.WriteAllText(SettingsFile, File.ReadAllText(SettingsFile).Replace("<Printer>", "<Old>").Replace("</Printer>", "</Old>"));
+            UserSettings.Instance = new UserSettings();
+            UserSettings.Instance.NumberPerRow = 2;
+
+            UserSettings.Instance.Save(new List<string>());
+
+            var saved = new UserSettings();
+            Assert.True(saved.GetIsFromFile());
+            Assert.Equal(2, saved.NumberPerRow);
+        }
+
         private class EditorService : IServiceProvider, IWindowsFormsEditorService
         {
             public Action<Control> User;
