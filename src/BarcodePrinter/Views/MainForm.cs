@@ -20,6 +20,8 @@ namespace BarcodePrinter.Views
     public class MainForm : Form, INotifyPropertyChanged
     {
         private bool restartFlag;
+        // One hidden topmost owner for every confirmation prompt, disposed with the form.
+        private readonly Form promptOwner = new Form { TopMost = true };
         private BindingList<BarcodeLabelVM> BarcodeLabelList = new BindingList<BarcodeLabelVM>();
         private BarcodeLabelVM barcodeLabelVM;
         public BarcodeLayoutControl BarcodeLayoutControl;
@@ -513,7 +515,7 @@ namespace BarcodePrinter.Views
             PrintFunction.PrintBatch(BarcodeLabelList);
 
             // The owner window is topmost so the prompt is not hidden behind the print dialogs.
-            DialogResult result = MessageBox.Show(new Form { TopMost = true }, "Clear all Barcode?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
+            DialogResult result = MessageBox.Show(promptOwner, "Clear all Barcode?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
             if (result == DialogResult.Yes)
             {
                 ClearList();
@@ -531,7 +533,7 @@ namespace BarcodePrinter.Views
             }
             else
             {
-                DialogResult result = MessageBox.Show(new Form { TopMost = true }, "Close application?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
+                DialogResult result = MessageBox.Show(promptOwner, "Close application?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
                 if (result == DialogResult.No)
                 {
                     e.Cancel = true;
@@ -541,7 +543,7 @@ namespace BarcodePrinter.Views
 
         private void btnClear_Click(object sender, EventArgs e)
         {
-            DialogResult result = MessageBox.Show(new Form { TopMost = true }, "Clear all Barcode?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
+            DialogResult result = MessageBox.Show(promptOwner, "Clear all Barcode?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
             if (result == DialogResult.Yes)
             {
                 ClearList();
@@ -688,7 +690,7 @@ namespace BarcodePrinter.Views
                     // keeps the designer changes unsaved.
                     if (this.PendingProductsListView.Items.Count > 0)
                     {
-                        DialogResult result2 = MessageBox.Show(new Form { TopMost = true }, "There are Pending Barcodes. Proceed with restart?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
+                        DialogResult result2 = MessageBox.Show(promptOwner, "There are Pending Barcodes. Proceed with restart?", "Confirm Box", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2);
                         if (result2 == DialogResult.No)
                         {
                             restartFlag = false;
@@ -748,6 +750,8 @@ namespace BarcodePrinter.Views
         {
             if (disposing && this.components != null)
                 this.components.Dispose();
+            if (disposing)
+                promptOwner.Dispose();
             base.Dispose(disposing);
         }
 
