@@ -134,7 +134,11 @@ namespace BarcodePrinter
                             zplBarCode += zplBarcodeType[0] + "N," + zplBarcodeType[2] + (barcode.Height + 10) + ",Y,N \n";
                             // The fourth entry prefixes the data with a Code 128 subset code,
                             // selecting subset C or B.
-                            zplBarCode += "^FD" + zplBarcodeType[3] + barcode.Data.ToString() + "^FS \n\n";
+                            // ~ and ^ in the data are sent with ^FH as hex bytes, as in label text.
+                            string data = barcode.Data.ToString();
+                            if (data.IndexOfAny("~^".ToCharArray()) != -1)
+                                zplBarCode += "^FH";
+                            zplBarCode += "^FD" + zplBarcodeType[3] + data.Replace("~", GetHexEquivalent("~")).Replace("^", GetHexEquivalent("^")) + "^FS \n\n";
                         }
                     }
                 }
