@@ -412,7 +412,7 @@ namespace BarcodePrinter
 
                         if (propertyType == typeof(decimal))
                         {
-                            property.SetValue(this, (decimal)tmpValue, null);
+                            property.SetValue(this, tmpValue, null);
                         }
                         else if (propertyType == typeof(int))
                         {
@@ -507,7 +507,7 @@ namespace BarcodePrinter
                                .GetCustomAttributes(typeof(DescriptionAttribute), true).Cast<DescriptionAttribute>().Single().Description;
         }
 
-        #region GeApplicationElement
+        #region GetApplicationElement
         /// <summary>
         /// Returns the trimmed value of the named child in the given section; when the child is
         /// missing it is added with defaultValue and the file is saved at once. Returns "" when no

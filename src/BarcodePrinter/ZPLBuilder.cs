@@ -26,7 +26,7 @@ namespace BarcodePrinter
 
         #endregion Fields
 
-        #region Proptperty
+        #region Property
         public List<BindingList<Control>> labelList { get; set; }
         #endregion Property
 
@@ -70,7 +70,7 @@ namespace BarcodePrinter
             // header and labels in one string.
             zplCompleteCode += leftMargin + "\n" + topMargin + "\n" + printSpeed + "\n" + printDarkness;
 
-            int orighLeft = 0;
+            int originLeft = 0;
             foreach (var label in labelList)
             {
                 string zplBarCode = "";
@@ -100,7 +100,7 @@ namespace BarcodePrinter
 	                        }
                             zplBarCode += "^CF0," + textHeight + "," + textHeight + " \n";
                             zplBarCode += "^FB" + (control.Width * 2) + "," + textLine + ",0," + GetContentAlignment(lbl.TextAlign) + "\n";
-                            zplBarCode += "^FO" + (GetFieldOriginX(lbl) + orighLeft) + "," + ((lbl.Location.Y * 2) + 8) + " \n";
+                            zplBarCode += "^FO" + (GetFieldOriginX(lbl) + originLeft) + "," + ((lbl.Location.Y * 2) + 8) + " \n";
 
                             string specialChars = "~^";
                             string text = lbl.Text;
@@ -126,7 +126,7 @@ namespace BarcodePrinter
 
                             // The second entry of the barcode type list is a per-symbology X
                             // offset added to the doubled position.
-                            double xReference = (barcode.Location.X * 2) + Convert.ToInt32(zplBarcodeType[1]) + orighLeft;
+                            double xReference = (barcode.Location.X * 2) + Convert.ToInt32(zplBarcodeType[1]) + originLeft;
                             double yReference = (barcode.Location.Y * 2) + 24;
                             zplBarCode += "^FO" + xReference + "," + yReference + "\n";
                             // The third entry is inserted before the height, giving the extra
@@ -144,7 +144,7 @@ namespace BarcodePrinter
                 }
 
                 zplCompleteCode += "\n" + zplBarCode;
-                orighLeft += incRight;
+                originLeft += incRight;
             }
 
             zplCompleteCode += "\n ^XZ";

@@ -63,7 +63,7 @@ namespace BarcodePrinter.Repositories
         /// Returns a grid-ready table with one row per product, or null on no result, cancellation
         /// or any exception. BarCode and ClientBarCode both take the first barcode here.
         /// </summary>
-        public async Task<DataTable> SearchProduct(string critera, InitialSearchBy searchBy)
+        public async Task<DataTable> SearchProduct(string criteria, InitialSearchBy searchBy)
         {
             try
             {
@@ -76,27 +76,27 @@ namespace BarcodePrinter.Repositories
                     // With empty criteria this asks for the plain product list; otherwise the same
                     // criterion fills all five placeholders of the combined search.
                     case InitialSearchBy.All:
-                        initialQuery = string.IsNullOrEmpty(critera) ? string.Format(APICmdHelper.product_list, critera) : string.Format(APICmdHelper.product_search_all, Enumerable.Repeat(Uri.EscapeDataString(critera), 5).ToArray());
+                        initialQuery = string.IsNullOrEmpty(criteria) ? string.Format(APICmdHelper.product_list, criteria) : string.Format(APICmdHelper.product_search_all, Enumerable.Repeat(Uri.EscapeDataString(criteria), 5).ToArray());
                         break;
 
                     case InitialSearchBy.ProductName:
-                        initialQuery = string.Format(APICmdHelper.product_search_name, Uri.EscapeDataString(critera));
+                        initialQuery = string.Format(APICmdHelper.product_search_name, Uri.EscapeDataString(criteria));
                         break;
 
                     case InitialSearchBy.Description:
-                        initialQuery = string.Format(APICmdHelper.product_search_desc, Uri.EscapeDataString(critera));
+                        initialQuery = string.Format(APICmdHelper.product_search_desc, Uri.EscapeDataString(criteria));
                         break;
 
                     case InitialSearchBy.ChineseName:
-                        initialQuery = string.Format(APICmdHelper.product_search_chinesename, Uri.EscapeDataString(critera));
+                        initialQuery = string.Format(APICmdHelper.product_search_chinesename, Uri.EscapeDataString(criteria));
                         break;
 
                     case InitialSearchBy.StockNo:
-                        initialQuery = string.Format(APICmdHelper.product_search_stockno, Uri.EscapeDataString(critera));
+                        initialQuery = string.Format(APICmdHelper.product_search_stockno, Uri.EscapeDataString(criteria));
                         break;
 
                     case InitialSearchBy.Barcode:
-                        initialQuery = string.Format(APICmdHelper.product_search_barcodes, Uri.EscapeDataString(critera));
+                        initialQuery = string.Format(APICmdHelper.product_search_barcodes, Uri.EscapeDataString(criteria));
                         break;
                 }
 
@@ -231,7 +231,7 @@ namespace BarcodePrinter.Repositories
         /// ApiSyncSettings.ItemsPerPage. Returns null on failure or cancellation, and an empty list
         /// when the data list is empty.
         /// </summary>
-        public async Task<List<Models.Product>> GetProducts(string critera, InitialSearchBy searchBy)
+        public async Task<List<Models.Product>> GetProducts(string criteria, InitialSearchBy searchBy)
         {
             try
             {
@@ -240,7 +240,7 @@ namespace BarcodePrinter.Repositories
 
                 Ctx.ThrowIfCancellationRequested();
                 // The text goes into the query string, so &, # and spaces stay part of it.
-                critera = Uri.EscapeDataString(critera);
+                criteria = Uri.EscapeDataString(criteria);
 
                 switch (searchBy)
                 {
@@ -249,27 +249,27 @@ namespace BarcodePrinter.Repositories
                         // one of the five fields matches.
                         string queryString = "name={0}&description={0}&chinese_name={0}&stock_no={0}&barcode={0}";
 
-                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, critera), ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, string.Format(queryString, criteria), ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ProductName:
-                        query = string.Format(APICmdHelper.barcode_printer, "name=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "name=" + criteria, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Description:
-                        query = string.Format(APICmdHelper.barcode_printer, "description=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "description=" + criteria, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.ChineseName:
-                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + critera, ApiSyncSettings.ItemsPerPage);
+                    query = string.Format(APICmdHelper.barcode_printer, "chinese_name=" + criteria, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.StockNo:
-                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "stock_no=" + criteria, ApiSyncSettings.ItemsPerPage);
                         break;
 
                     case InitialSearchBy.Barcode:
-                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + critera, ApiSyncSettings.ItemsPerPage);
+                        query = string.Format(APICmdHelper.barcode_printer, "barcode=" + criteria, ApiSyncSettings.ItemsPerPage);
                         break;
                 }
 
@@ -300,8 +300,8 @@ namespace BarcodePrinter.Repositories
                             {
                                 // Looking up by rec.Branch finds the first entry for that branch,
                                 // so a second entry for the same branch keeps the first date.
-                                var recDateInt = ps.ReceivedDates.FirstOrDefault(b => b.Branch == rec.Branch).Received_Date;
-                                _receivedDateDictionary[rec.Branch] = recDateInt;
+                                var recDate = ps.ReceivedDates.FirstOrDefault(b => b.Branch == rec.Branch).Received_Date;
+                                _receivedDateDictionary[rec.Branch] = recDate;
                             }
 
                             // The values are reset for each product so codes from the previous

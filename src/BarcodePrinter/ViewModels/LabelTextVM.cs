@@ -75,21 +75,21 @@ namespace BarcodePrinter.ViewModels
                     newPriceString = UserSettings.Instance.PriceCurrency + string.Format("{0:n}", newPrice);
                 }
 
-                var muliplePrice = DisplayMultiplePrice();
+                var multiplePrice = DisplayMultiplePrice();
 
-                if (muliplePrice.Length != 0)
+                if (multiplePrice.Length != 0)
                 {
                     // The regular price is padded so the whole line is about 19 characters before
                     // the second price. For example "$5.00" (5) with "$4.50" (5) pads to 9, plus
                     // one space.
                     var originalPriceMaxLen = 19;
-                    var lenCount = originalPriceMaxLen - (newPriceString.Length + muliplePrice.Length);
+                    var lenCount = originalPriceMaxLen - (newPriceString.Length + multiplePrice.Length);
                     // A pair of prices that is already too long is not padded at all, and only the
                     // single separating space is kept.
                     if (lenCount < 0)
                         lenCount = 0;
 
-                    productPrice = $"{newPriceString.PadRight(lenCount, ' ')} {muliplePrice}";
+                    productPrice = $"{newPriceString.PadRight(lenCount, ' ')} {multiplePrice}";
                 }
                 else
                     productPrice = newPriceString;
