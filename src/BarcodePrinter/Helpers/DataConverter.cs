@@ -24,13 +24,12 @@ namespace BarcodePrinter.Helpers
             return dte.ToString(format);
         }
         /// <summary>
-        /// Not a calendar serial: adds dateSerial seconds to the current local time, so 60 gives
-        /// one minute from now.
+        /// Adds the given seconds to the current local time, so 60 gives one minute from now.
         /// </summary>
-        public static DateTime DateParser(int dateSerial)
+        public static DateTime DateParser(int seconds)
         {
             DateTime date = System.DateTime.Now;
-            date = date.AddSeconds(dateSerial);
+            date = date.AddSeconds(seconds);
             return date;
         }
 

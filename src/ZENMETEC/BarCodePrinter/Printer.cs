@@ -20,7 +20,7 @@ namespace ZENMETEC.BarCodePrinter
         /// This maps a flag to the guardwhitespace option token, using the same present-or-absent
         /// rule as the include flags.
         /// </summary>
-        private string GetGuardWhitespaceString(bool incltext) { if (incltext) return "guardwhitespace"; else return ""; }
+        private string GetGuardWhitespaceString(bool guardwhitespace) { if (guardwhitespace) return "guardwhitespace"; else return ""; }
 
         /// <summary>
         /// A PostScript string literal is delimited by parentheses, so an unbalanced paren in user
