@@ -40,8 +40,8 @@ Public Class Main
         ' Tier 0 locks the template combo on index 0 (Mau00). Currency, unit and weight stay
         ' disabled as set in the designer, so their default text reaches the label.
         If Connect.pro = 0 Then
-            Dim abc As New Information
-            abc.ShowDialog()
+            Dim info As New Information
+            info.ShowDialog()
             cbo_Mauin.Enabled = False
 
             cbo_Mauin.SelectedIndex = 0

@@ -232,7 +232,7 @@ namespace BarcodePrinter.Models
                 this.CategoryCode = row["categorycode"].ToString();
                 this.SupplierCode = row["suppliercode"].ToString();
                 // Only the text "1" counts as packaged.
-                this.HasPackage = row["ispackage"].ToString() == "1" ? true : false;
+                this.HasPackage = row["ispackage"].ToString() == "1";
 
                 // Picks the promotion with the smallest quantity of at least 1 for this product
                 // and branch. Values are truncated, not rounded, to two decimals: 2.999 gives

@@ -119,11 +119,11 @@ namespace BarcodePrinter.Views
         {
             if (this.InvokeRequired)
             {
-                InvalidateProductInfoControl a = delegate ()
+                InvalidateProductInfoControl invalidate = delegate ()
                 {
                     ThreadProc();
                 };
-                this.Invoke(a);
+                this.Invoke(invalidate);
             }
             else
             {
@@ -460,9 +460,7 @@ namespace BarcodePrinter.Views
                 pnlPreviewBody.Controls.Add(BarcodeLayoutControl);
                 UpdatePrintCountDisplay();
 
-                var lc = ProductsController.Products;
-                if (lc != null)
-                    lc.Clear();
+                ProductsController.Products?.Clear();
 
                 ProductInfoControl.btnEncodeProduct.Enabled = !UserSettings.UseWebApi;
             }
